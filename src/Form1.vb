@@ -73,11 +73,11 @@ Public Class Form1
 
                 ' Only 90-byte datagrams are taken as module replies. UDP_Bytes is shared with the
                 ' UI thread, so this thread spins until Timer2 has copied the reply and cleared
-                ' Need_Process; otherwise the next ReceiveFrom could overwrite the buffer
-                ' mid-read.
+                ' Need_Process (or the window closes); otherwise the next ReceiveFrom could
+                ' overwrite the buffer mid-read.
                 If AAA = 90 Then
                     Need_Process = True
-                    Do While Need_Process
+                    Do While Need_Process And In_Thread
                     Loop
                 End If
         Loop
@@ -370,7 +370,7 @@ Public Class Form1
         ComboBox1.SelectedIndex = 0
 
         ' Requests are broadcast to Send_Port; modules reply to Receive_Port.
-        SendPoint.Address = System.Net.IPAddress.Parse("255.255.255.255")
+        SendPoint.Address = System.Net.IPAddress.Parse(My.Settings.Broadcast_IP)
         SendPoint.Port = Send_Port
         Hidden_MAC = ""
     End Sub
