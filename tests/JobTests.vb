@@ -140,6 +140,8 @@ Public Class JobTests
         Dim receiver = CType(GetType(WindowsApplication1.Form1).GetField("tUDP", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), Thread)
         Assert.True(receiver.Join(2000))
         Using socket As New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
+            ' Mono shares ports by default; an exclusive bind fails while the form's socket is open.
+            socket.ExclusiveAddressUse = True
             socket.Bind(New IPEndPoint(IPAddress.Loopback, 12011))
         End Using
     End Sub
