@@ -47,6 +47,12 @@ Public Class Form1
             UDP_Server.EnableBroadcast = True
         Catch ex As Exception
             MsgBox("※※※ERROR※※※ " & vbCrLf & ex.Message & vbCrLf)
+            ' With no bound socket no thread starts; the next scan tries again.
+            If UDP_Server IsNot Nothing Then
+                UDP_Server.Close()
+            End If
+            UDP_Server = Nothing
+            Exit Sub
 
         End Try
         '启动线程  
@@ -72,12 +78,13 @@ Public Class Form1
             End Try
 
                 ' Only 90-byte datagrams are taken as module replies. UDP_Bytes is shared with the
-                ' UI thread, so this thread spins until Timer2 has copied the reply and cleared
-                ' Need_Process (or the window closes); otherwise the next ReceiveFrom could
+                ' UI thread, so this thread waits, 1 ms at a time, until Timer2 has copied the reply and
+                ' cleared Need_Process (or the window closes); otherwise the next ReceiveFrom could
                 ' overwrite the buffer mid-read.
                 If AAA = 90 Then
                     Need_Process = True
                     Do While Need_Process And In_Thread
+                        Thread.Sleep(1)
                     Loop
                 End If
         Loop
@@ -380,6 +387,11 @@ Public Class Form1
         ComboBox1.Enabled = False
         If Not In_Thread Then
             StartUDP()
+        End If
+        If UDP_Server Is Nothing Then
+            ' Nothing is bound, so another adapter may be chosen.
+            ComboBox1.Enabled = True
+            Exit Sub
         End If
         Send_Bytes(0) = 0
         UDP_Server.SendTo(Send_Bytes, SendPoint)

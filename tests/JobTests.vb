@@ -50,6 +50,31 @@ Public Class JobTests
         Pump_Until(Function() Form.DataGridView1.Rows.Count = specs.Length AndAlso Row(specs.Length - 1)(0) <> "")
     End Sub
 
+    ''' <summary>Holds the receive port on 127.0.0.1 so that no other socket can bind it.</summary>
+    Shared Function Hold_Receive_Port() As Socket
+        Dim socket As New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
+        ' Mono shares ports by default; an exclusive bind fails while another socket holds the port.
+        socket.ExclusiveAddressUse = True
+        socket.Bind(New IPEndPoint(IPAddress.Loopback, 12011))
+        Return socket
+    End Function
+
+    ''' <summary>Runs click and closes each message box it shows; tells whether one showed.</summary>
+    Function Message_Shown(click As Action) As Boolean
+        Dim shown = False
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler closer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f IsNot Form).ToList()
+                                            shown = True
+                                            box.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            click()
+        End Using
+        Return shown
+    End Function
+
     Sub Click_Row(index As Integer)
         GetType(DataGridView).GetMethod("OnCellClick", BindingFlags.NonPublic Or BindingFlags.Instance) _
             .Invoke(Form.DataGridView1, {New DataGridViewCellEventArgs(0, index)})
@@ -65,12 +90,24 @@ Public Class JobTests
 
     <Fact>
     Sub Scan_lists_each_module_once()
+        ' While the receive port is held the bind fails: the error shows, nothing is sent and the
+        ' adapter may be chosen again; a later scan binds.
+        Form.Show()
+        Form.ComboBox1.SelectedItem = "127.0.0.1"
+        Using held = Hold_Receive_Port()
+            Assert.True(Message_Shown(AddressOf Form.Button1.PerformClick))
+        End Using
+        Assert.True(Form.ComboBox1.Enabled)
         Scan(E_Module, M_Module, P_Module)
         Assert.False(Form.ComboBox1.Enabled)
         Assert.Equal({"0A:1A:2B:3C:4D:FE", "10.0.0.11", "255.255.0.0", "10.0.0.1", "503", "M-IO", "Line 2", "5"}, Row(1))
 
         Modules.Records(1)(7) = 6
+        Dim cpu = Process.GetCurrentProcess().TotalProcessorTime
         Form.Button1.PerformClick()
+        ' While a reply waits for Timer2, the receive thread must not spin a core.
+        Thread.Sleep(500)
+        Assert.InRange(Process.GetCurrentProcess().TotalProcessorTime - cpu, TimeSpan.Zero, TimeSpan.FromMilliseconds(250))
         Pump_Until(Function() Row(1)(7) = "6")
         Assert.Equal(3, Form.DataGridView1.Rows.Count)
     End Sub
@@ -139,10 +176,6 @@ Public Class JobTests
         Form.Close()
         Dim receiver = CType(GetType(WindowsApplication1.Form1).GetField("tUDP", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), Thread)
         Assert.True(receiver.Join(2000))
-        Using socket As New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
-            ' Mono shares ports by default; an exclusive bind fails while the form's socket is open.
-            socket.ExclusiveAddressUse = True
-            socket.Bind(New IPEndPoint(IPAddress.Loopback, 12011))
-        End Using
+        Hold_Receive_Port().Close()
     End Sub
 End Class
