@@ -14,7 +14,7 @@ Public Class Form1
     Dim UDP_Bytes(10000) As Byte
     Const Max_Device = 100
 
-    Dim Total_Deive = 0
+    Dim Total_Device = 0
     Dim Selected_Device As Integer
     Dim Current_Device As Integer
     Dim Device_Name As String
@@ -210,14 +210,14 @@ Public Class Form1
         End If
         Copy_Data(Current_Device)
 
-        If Total_Deive = 0 Then
+        If Total_Device = 0 Then
             Current_Device = -1
         Else
             Current_Device = -1
             Dim Dev_incr As Integer
             ' Rows are matched by MAC, so a repeat reply updates its row instead of adding one.
-            ' Users cannot add or delete rows, so row indexes stay in step with Total_Deive.
-            For Dev_incr = 0 To Total_Deive - 1
+            ' Users cannot add or delete rows, so row indexes stay in step with Total_Device.
+            For Dev_incr = 0 To Total_Device - 1
                 If MAC_Str = DataGridView1.Rows(Dev_incr).Cells(0).Value Then
                     Current_Device = Dev_incr
                     Exit For
@@ -227,8 +227,8 @@ Public Class Form1
 
         If Current_Device = -1 Then
             DataGridView1.Rows.Add()
-            Total_Deive += 1
-            Current_Device = Total_Deive - 1
+            Total_Device += 1
+            Current_Device = Total_Device - 1
         End If
 
         DataGridView1.Rows(Current_Device).Cells(0).Value = MAC_Str
@@ -277,7 +277,7 @@ Public Class Form1
     ''' Any octet after a missing dot stays 0, e.g. "192.168.1" gives 192.168.0.0. Octets wrap
     ''' modulo 256, so 300 becomes 44.
     ''' </summary>
-    Sub Covert_IP2Byte(Str1 As String)
+    Sub Convert_IP2Byte(Str1 As String)
         Byte_4(0) = 0
         Byte_4(1) = 0
         Byte_4(2) = 0
@@ -339,7 +339,7 @@ Public Class Form1
         Send_Bytes(76) = Port \ 256
         Send_Bytes(77) = Port Mod 256
 
-        Covert_IP2Byte(TextBox1.Text)
+        Convert_IP2Byte(TextBox1.Text)
         Send_Bytes(78) = Byte_4(0)
         Send_Bytes(79) = Byte_4(1)
         Send_Bytes(80) = Byte_4(2)
@@ -347,13 +347,13 @@ Public Class Form1
         ' Writes back the bytes that are actually sent. Str puts a leading space before positive
         ' numbers, and Replace strips it.
         TextBox1.Text = Replace(Str(Byte_4(0)) + "." + Str(Byte_4(1)) + "." + Str(Byte_4(2)) + "." + Str(Byte_4(3)), " ", "")
-        Covert_IP2Byte(TextBox2.Text)
+        Convert_IP2Byte(TextBox2.Text)
         Send_Bytes(82) = Byte_4(0)
         Send_Bytes(83) = Byte_4(1)
         Send_Bytes(84) = Byte_4(2)
         Send_Bytes(85) = Byte_4(3)
         TextBox2.Text = Replace(Str(Byte_4(0)) + "." + Str(Byte_4(1)) + "." + Str(Byte_4(2)) + "." + Str(Byte_4(3)), " ", "")
-        Covert_IP2Byte(TextBox3.Text)
+        Convert_IP2Byte(TextBox3.Text)
         Send_Bytes(86) = Byte_4(0)
         Send_Bytes(87) = Byte_4(1)
         Send_Bytes(88) = Byte_4(2)
