@@ -64,11 +64,11 @@ Public Class Form1
         Dim Life As Integer
         Dim RemotePoint As New System.Net.IPEndPoint(IPAddress.Any, 0)
         In_Thread = True
-        Dim AAA As Integer
+        Dim Received_Length As Integer
 
         Do While In_Thread
             Try
-                AAA = UDP_Server.ReceiveFrom(UDP_Bytes, RemotePoint)
+                Received_Length = UDP_Server.ReceiveFrom(UDP_Bytes, RemotePoint)
 
             Catch ex As System.Exception
                 ' Closing the socket in FormClosing makes the blocking ReceiveFrom throw, and that
@@ -81,7 +81,7 @@ Public Class Form1
                 ' UI thread, so this thread waits, 1 ms at a time, until Timer2 has copied the reply and
                 ' cleared Need_Process (or the window closes); otherwise the next ReceiveFrom could
                 ' overwrite the buffer mid-read.
-                If AAA = 90 Then
+                If Received_Length = 90 Then
                     Need_Process = True
                     Do While Need_Process And In_Thread
                         Thread.Sleep(1)
@@ -250,12 +250,12 @@ Public Class Form1
 
     End Sub
 
-    Function to_IP_Str(ByVal Pnt1 As Integer) As String
+    Function to_IP_Str(ByVal Offset As Integer) As String
         to_IP_Str = ""
         Dim incr As Integer
 
         For incr = 0 To 3
-            to_IP_Str = to_IP_Str & UDP_Bytes(incr + Pnt1)
+            to_IP_Str = to_IP_Str & UDP_Bytes(incr + Offset)
             If incr < 3 Then
                 to_IP_Str = to_IP_Str + "."
             End If
@@ -277,36 +277,36 @@ Public Class Form1
     ''' Any octet after a missing dot stays 0, e.g. "192.168.1" gives 192.168.0.0. Octets wrap
     ''' modulo 256, so 300 becomes 44.
     ''' </summary>
-    Sub Convert_IP2Byte(Str1 As String)
+    Sub Convert_IP2Byte(IP_Text As String)
         Byte_4(0) = 0
         Byte_4(1) = 0
         Byte_4(2) = 0
         Byte_4(3) = 0
-        Dim digit As Integer
-        Dim digit2 As Integer
-        digit = InStr(Str1, ".")
-        If digit = 0 Then
+        Dim Dot_Pos As Integer
+        Dim Last_Dot_Pos As Integer
+        Dot_Pos = InStr(IP_Text, ".")
+        If Dot_Pos = 0 Then
             Exit Sub
         End If
-        Byte_4(0) = Val(Mid(Str1, 1, digit - 1)) Mod 256
-        digit2 = digit
-        digit = InStr(digit2 + 1, Str1, ".")
-        If digit = 0 Then
+        Byte_4(0) = Val(Mid(IP_Text, 1, Dot_Pos - 1)) Mod 256
+        Last_Dot_Pos = Dot_Pos
+        Dot_Pos = InStr(Last_Dot_Pos + 1, IP_Text, ".")
+        If Dot_Pos = 0 Then
             Exit Sub
         End If
-        Byte_4(1) = Val(Mid(Str1, digit2 + 1, digit - digit2 - 1)) Mod 256
-        digit2 = digit
-        digit = InStr(digit2 + 1, Str1, ".")
-        If digit = 0 Then
+        Byte_4(1) = Val(Mid(IP_Text, Last_Dot_Pos + 1, Dot_Pos - Last_Dot_Pos - 1)) Mod 256
+        Last_Dot_Pos = Dot_Pos
+        Dot_Pos = InStr(Last_Dot_Pos + 1, IP_Text, ".")
+        If Dot_Pos = 0 Then
             Exit Sub
         End If
-        Byte_4(2) = Val(Mid(Str1, digit2 + 1, digit - digit2 - 1)) Mod 256
-        Byte_4(3) = Val(Mid(Str1, digit + 1, 3)) Mod 256
+        Byte_4(2) = Val(Mid(IP_Text, Last_Dot_Pos + 1, Dot_Pos - Last_Dot_Pos - 1)) Mod 256
+        Byte_4(3) = Val(Mid(IP_Text, Dot_Pos + 1, 3)) Mod 256
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Dim temp_char As String
-        temp_char = TextBox4.Text
+        Dim Name_Text As String
+        Name_Text = TextBox4.Text
 
         Dim incr As Integer
         For incr = 10 To 75
@@ -314,20 +314,20 @@ Public Class Form1
         Next
 
         ' An empty name is sent as a single space (32).
-        If temp_char = "" Then
+        If Name_Text = "" Then
             Send_Bytes(10) = 32
             TextBox4.Text = " "
         Else
-            Dim aaa() As Byte
-            aaa = System.Text.Encoding.UTF8.GetBytes(TextBox4.Text)
-            Dim Len1 As Integer
-            Len1 = aaa.Length
+            Dim Name_Bytes() As Byte
+            Name_Bytes = System.Text.Encoding.UTF8.GetBytes(TextBox4.Text)
+            Dim Name_Length As Integer
+            Name_Length = Name_Bytes.Length
             ' Capped at 60 bytes so the name fits in 10..69.
-            If Len1 > 60 Then
-                Len1 = 60
+            If Name_Length > 60 Then
+                Name_Length = 60
             End If
-            For incr = 0 To Len1 - 1
-                Send_Bytes(incr + 10) = aaa(incr)
+            For incr = 0 To Name_Length - 1
+                Send_Bytes(incr + 10) = Name_Bytes(incr)
             Next
 
         End If
