@@ -61,7 +61,6 @@ Public Class Form1
     End Sub
 
     Private Sub tUDP_Server()
-        Dim Life As Integer
         Dim RemotePoint As New System.Net.IPEndPoint(IPAddress.Any, 0)
         In_Thread = True
         Dim Received_Length As Integer
@@ -305,8 +304,6 @@ Public Class Form1
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Dim Name_Text As String
-        Name_Text = TextBox4.Text
 
         Dim incr As Integer
         For incr = 10 To 75
@@ -314,7 +311,7 @@ Public Class Form1
         Next
 
         ' An empty name is sent as a single space (32).
-        If Name_Text = "" Then
+        If TextBox4.Text = "" Then
             Send_Bytes(10) = 32
             TextBox4.Text = " "
         Else
