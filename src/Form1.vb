@@ -304,7 +304,6 @@ Public Class Form1
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-
         Dim incr As Integer
         For incr = 10 To 75
             Send_Bytes(incr) = 0
